@@ -1,0 +1,31 @@
+Imports System.IO
+
+Module Modulo
+    ''' <summary>
+    ''' Appends one string pair to a flat JSON object. For example, ("A","1") gives {"A":"1"}, and
+    ''' then ("B","2", that) gives {"A":"1","B":"2"}.
+    ''' </summary>
+    Public Function jlJSON(ByVal Nombre As String, ByVal Valor As String, Optional ByVal Cadena As String = "") As String
+        If Cadena = Space(0) Then
+            Cadena = "{"
+        ElseIf Right(Cadena, 1) = "}" Then
+            Cadena = Left(Cadena, Cadena.Length - 1) & ","
+        End If
+        Cadena = Cadena & """" & Nombre & """" & ":" & """" & Valor & """" & "}"
+        Return Cadena
+    End Function
+    ''' <summary>
+    ''' The whole file is read into memory. The returned stream is left positioned at its end.
+    ''' </summary>
+    Function FileToMemory(ByVal Filename As String) As MemoryStream
+        Dim ms As New MemoryStream()
+        Dim fs As New FileStream(Filename, FileMode.Open)
+        Dim img(fs.Length() - 1) As Byte
+
+        fs.Read(img, 0, img.Length())
+        fs.Close()
+        ms.Write(img, 0, img.Length())
+        Return ms
+    End Function
+
+End Module
