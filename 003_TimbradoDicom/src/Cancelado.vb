@@ -58,9 +58,9 @@
         End Get
     End Property
     Public Function Cancelar() As Int16
-        Dim oWebService As New mx.timbrefiscal.cancelacion.BuzonFiscalCorporativoWS
-        Dim oRequest As New mx.timbrefiscal.cancelacion.RequestCancelaCFDiType
-        Dim oResponse As New mx.timbrefiscal.cancelacion.ResponseCancelaCFDiType()
+        Dim oWebService As New mx.timbrefiscal.cancela.BuzonFiscalCorporativoWS
+        Dim oRequest As New mx.timbrefiscal.cancela.RequestCancelaCFDiType
+        Dim oResponse As New mx.timbrefiscal.cancela.ResponseCancelaCFDiType()
         Dim vrError As Int16, vIntError As Integer
         Dim vLicencia As Security.Cryptography.X509Certificates.X509Certificate2
 

@@ -1,4 +1,9 @@
 using System;
+using System.Globalization;
+using System.IO;
+using System.Net;
+using System.Reflection;
+using System.Text;
 using System.Xml;
 using Prisatec.WS.Conector;
 
@@ -75,6 +80,129 @@ namespace Prisatec.WS.Conector.Impl
 			set {_Xml=value;}
 		}
         #endregion
+    }
+
+    /// <summary>
+    /// The connector over SOAP 1.1: the request is built in the order that IConectorPrisatec
+    /// documents, sent with HTTP basic credentials, and the answer is kept for reading.
+    /// </summary>
+    public class SISEvDFF : IConectorPrisatec
+    {
+        private const string SoapEnvelope = "http://schemas.xmlsoap.org/soap/envelope/";
+
+        #region Variables privadas
+		private string _usuario;
+		private string _password;
+		private string _endPoint;
+		private string _nameSpace;
+		private string _metodo;
+		private XmlDocument _peticion;
+		private XmlElement _operacion;
+		private XmlDocument _respuesta;
+        #endregion
+
+		#region Métodos y funciones publicos
+		public void establecerAcceso(string usuario, string password)
+		{
+			_usuario=usuario;
+			_password=password;
+		}
+
+		public void establecerEndPoint(string endPoint)
+		{
+			_endPoint=endPoint;
+		}
+
+		public void establecerSoapAction(string nameSpace, string metodo)
+		{
+			_nameSpace=nameSpace;
+			_metodo=metodo;
+		}
+
+		public void crearPeticion()
+		{
+			_peticion=new XmlDocument();
+			XmlElement sobre=_peticion.CreateElement("soap", "Envelope", SoapEnvelope);
+			XmlElement cuerpo=_peticion.CreateElement("soap", "Body", SoapEnvelope);
+			_operacion=_peticion.CreateElement(_metodo, _nameSpace);
+			_peticion.AppendChild(sobre).AppendChild(cuerpo).AppendChild(_operacion);
+		}
+
+		public void asignarEnPeticion(string nombre, object value)
+		{
+			_operacion.AppendChild(Elemento(nombre, value));
+		}
+
+		public void consumirServicio()
+		{
+			_respuesta=null;
+			try
+			{
+				HttpWebRequest solicitud=(HttpWebRequest)WebRequest.Create(_endPoint);
+				solicitud.Method="POST";
+				solicitud.ContentType="text/xml; charset=utf-8";
+				solicitud.Headers["SOAPAction"]="\""+_nameSpace+_metodo+"\"";
+				solicitud.Headers[HttpRequestHeader.Authorization]="Basic "+Convert.ToBase64String(Encoding.UTF8.GetBytes(_usuario+":"+_password));
+				using (Stream flujo=solicitud.GetRequestStream())
+					_peticion.Save(flujo);
+				_respuesta=Leer(solicitud.GetResponse());
+			}
+			catch (Exception ex)
+			{
+				throw new ConectorPrisatecException(Falla(ex as WebException) ?? ex.Message, ex);
+			}
+		}
+
+		public object obtenerDeRespuesta(string nombre)
+		{
+			if (_respuesta==null)
+				return null;
+			foreach (XmlElement elemento in _respuesta.GetElementsByTagName("*"))
+				if (elemento.LocalName==nombre)
+					return elemento.InnerText;
+			return null;
+		}
+		#endregion
+
+		#region Métodos y funciones privados
+		// A simple value is written as the element's text; an object, with one child for each
+		// public property.
+		private XmlElement Elemento(string nombre, object value)
+		{
+			XmlElement elemento=_peticion.CreateElement(nombre, _nameSpace);
+			if (value is string || value is ValueType)
+				elemento.InnerText=Convert.ToString(value, CultureInfo.InvariantCulture);
+			else if (value!=null)
+				foreach (PropertyInfo propiedad in value.GetType().GetProperties())
+					elemento.AppendChild(Elemento(propiedad.Name, propiedad.GetValue(value, null)));
+			return elemento;
+		}
+
+		private static XmlDocument Leer(WebResponse respuesta)
+		{
+			XmlDocument documento=new XmlDocument();
+			using (respuesta)
+			using (Stream flujo=respuesta.GetResponseStream())
+				documento.Load(flujo);
+			return documento;
+		}
+
+		// A SOAP fault comes with an HTTP error: its faultstring tells why.
+		private static string Falla(WebException ex)
+		{
+			if (ex==null || ex.Response==null)
+				return null;
+			try
+			{
+				XmlNodeList texto=Leer(ex.Response).GetElementsByTagName("faultstring");
+				return texto.Count>0 ? texto[0].InnerText : null;
+			}
+			catch (XmlException)
+			{
+				return null;
+			}
+		}
+		#endregion
     }
 
     public class ConectorPrisatecException : Exception

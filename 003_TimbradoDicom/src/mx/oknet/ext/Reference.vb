@@ -194,6 +194,9 @@ Namespace mx.oknet.ext
         End Function
     End Class
     
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")>  _
+    Public Delegate Sub ext_ventaCompletedEventHandler(ByVal sender As Object, ByVal e As ext_ventaCompletedEventArgs)
+    
     ''' <summary>
     ''' Completion data for ext_venta. results keeps the same slot order as the blocking call.
     ''' </summary>
@@ -234,6 +237,9 @@ Namespace mx.oknet.ext
         End Property
     End Class
     
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")>  _
+    Public Delegate Sub ext_traspasoCompletedEventHandler(ByVal sender As Object, ByVal e As ext_traspasoCompletedEventArgs)
+    
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -268,6 +274,9 @@ Namespace mx.oknet.ext
             End Get
         End Property
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420")>  _
+    Public Delegate Sub consultar_saldoCompletedEventHandler(ByVal sender As Object, ByVal e As consultar_saldoCompletedEventArgs)
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.5420"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _

@@ -465,4 +465,156 @@ Namespace mx.timbrefiscal.cancela
             End Set
         End Property
     End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.buzonfiscal.com/ns/xsd/bf/bfcorp/32"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3053"),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class RequestCancelaCFDiType
+        
+        Private rfcEmisorField As String
+        
+        Private rfcReceptorField As String
+        
+        Private uuidField As String
+        
+        Private refIDField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property rfcEmisor() As String
+            Get
+                Return Me.rfcEmisorField
+            End Get
+            Set
+                Me.rfcEmisorField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property rfcReceptor() As String
+            Get
+                Return Me.rfcReceptorField
+            End Get
+            Set
+                Me.rfcReceptorField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property uuid() As String
+            Get
+                Return Me.uuidField
+            End Get
+            Set
+                Me.uuidField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property refID() As String
+            Get
+                Return Me.refIDField
+            End Get
+            Set
+                Me.refIDField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.buzonfiscal.com/ns/xsd/bf/RequestGeneraCFDI"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3053"),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class DocumentoType
+    End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.buzonfiscal.com/ns/xsd/bf/bfcorp/32"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3053"),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class ResponseGeneraCFDiType
+    End Class
+    
+    <System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.buzonfiscal.com/ns/bf/conector/1"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.3053"),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class messageType
+        
+        Private codeField As Integer
+        
+        Private messageField As String
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property code() As Integer
+            Get
+                Return Me.codeField
+            End Get
+            Set
+                Me.codeField = value
+            End Set
+        End Property
+        
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property message() As String
+            Get
+                Return Me.messageField
+            End Get
+            Set
+                Me.messageField = value
+            End Set
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub generaCFDiCompletedEventHandler(ByVal sender As Object, ByVal e As generaCFDiCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class generaCFDiCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResponseGeneraCFDiType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResponseGeneraCFDiType)
+            End Get
+        End Property
+    End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053")>  _
+    Public Delegate Sub cancelaCFDiCompletedEventHandler(ByVal sender As Object, ByVal e As cancelaCFDiCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.3053"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class cancelaCFDiCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        
+        Private results() As Object
+        
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+        
+        Public ReadOnly Property Result() As ResponseCancelaCFDiType
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),ResponseCancelaCFDiType)
+            End Get
+        End Property
+    End Class
 End Namespace
