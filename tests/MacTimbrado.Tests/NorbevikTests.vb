@@ -23,6 +23,7 @@ Public Class NorbevikTests
         Dim saldo = norbevik.Saldo()
         norbevik.Monto = "100"
 
+        Assert.Equal(1000, saldo)
         Assert.Equal("ACEPTADA", norbevik.Venta())
         Assert.NotEqual("", norbevik.FolioOperador)
         Assert.Equal(saldo - 100, norbevik.Saldo())
