@@ -9,8 +9,8 @@ mono stubs/ServidorSoap/$salida/ServidorSoap.exe &
 servicio=$!
 trap 'kill $servicio' EXIT
 # My.Settings are read from the calling program's .config: under Mono, the one of the program
-# that was started. The runner is copied beside the VB tests and given their App.config, and runs
-# them in its own AppDomain.
+# that was started. The runner is copied beside the VB tests, given their App.config, and runs
+# them without an AppDomain of their own.
 vb=tests/MacTimbrado.Tests/$salida
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/{xunit.console.exe,*.dll} $vb/
 cp $vb/MacTimbrado.Tests.dll.config $vb/xunit.console.exe.config
