@@ -51,7 +51,7 @@ Module Programa
                 ateb.Usuario = args(2)
                 ateb.Password = args(3)
                 Console.WriteLine("Timbrar: " & ateb.Timbrar(File.ReadAllText(args(1))))
-                Mostrar(ateb, "UUID", "FechaTimbrado", "SelloSAT", "eError")
+                Mostrar(ateb, "UUID", "FechaTimbrado", "SelloSAT", "Version", "eError")
             Case "cancelar"
                 Dim cancelado As New Cancelado
                 cancelado.URLWebService = Ajuste("URLServicio")

@@ -65,23 +65,22 @@
         Dim vLicencia As Security.Cryptography.X509Certificates.X509Certificate2
 
         vrError = 0
-        ' Cleared first so a failed call never reports the date from an earlier call.
+        ' Cleared first so a call never reports the date or error of an earlier call.
         vFechaCanc = Space(0)
+        vError = Space(0)
         oRequest.rfcEmisor = vRFCEmisor
         oRequest.rfcReceptor = vRFCReceptor
         oRequest.uuid = vUUID
         oRequest.refID = vRefID
 
         ' In Visual Basic an unset string compares equal to an empty one, so the certificate is
-        ' attached only when a PFX path was given.
-        If vPFX <> Space(0) Then
-            ' This load runs outside the Try, so a bad path or password raises to the caller
-            ' instead of returning -1.
-            vLicencia = New Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
-            oWebService.ClientCertificates.Add(vLicencia)
-        End If
-        oWebService.Url = vURLWebService
+        ' attached only when a PFX path was given. A bad path or password returns -1 too.
         Try
+            If vPFX <> Space(0) Then
+                vLicencia = New Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
+                oWebService.ClientCertificates.Add(vLicencia)
+            End If
+            oWebService.Url = vURLWebService
             oResponse = oWebService.cancelaCFDi(oRequest)
             If Not oResponse.canceled Then
                 vIntError = oResponse.Result.Message(0).code

@@ -3,7 +3,7 @@ Imports System.IO
 Module Modulo
     ''' <summary>
     ''' Appends one string pair to a flat JSON object. For example, ("A","1") gives {"A":"1"}, and
-    ''' then ("B","2", that) gives {"A":"1","B":"2"}.
+    ''' then ("B","2", that) gives {"A":"1","B":"2"}. A quote or backslash in Valor is escaped.
     ''' </summary>
     Public Function jlJSON(ByVal Nombre As String, ByVal Valor As String, Optional ByVal Cadena As String = "") As String
         If Cadena = Space(0) Then
@@ -11,7 +11,7 @@ Module Modulo
         ElseIf Right(Cadena, 1) = "}" Then
             Cadena = Left(Cadena, Cadena.Length - 1) & ","
         End If
-        Cadena = Cadena & """" & Nombre & """" & ":" & """" & Valor & """" & "}"
+        Cadena = Cadena & """" & Nombre & """" & ":" & """" & Replace(Replace(Valor, "\", "\\"), """", "\""") & """" & "}"
         Return Cadena
     End Function
     ''' <summary>
@@ -19,7 +19,7 @@ Module Modulo
     ''' </summary>
     Function FileToMemory(ByVal Filename As String) As MemoryStream
         Dim ms As New MemoryStream()
-        Dim fs As New FileStream(Filename, FileMode.Open)
+        Dim fs As New FileStream(Filename, FileMode.Open, FileAccess.Read)
         Dim img(fs.Length() - 1) As Byte
 
         fs.Read(img, 0, img.Length())

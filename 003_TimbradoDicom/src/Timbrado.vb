@@ -112,33 +112,31 @@ Public Class Timbrado
         Dim MsInput As MemoryStream
         Dim ErrorCode As Short
 
-        ' This step and the request building below also run outside the Try, so failures here
-        ' propagate to the caller.
-        MsInput = FileToMemory(vXML)
-        Request = New TimbradoDicom.mx.timbrefiscal.www.RequestTimbradoCFDType
-        ErrorCode = 0
-
-        Request.InfoBasica = New TimbradoDicom.mx.timbrefiscal.www.InfoBasicaType
-        Request.InfoBasica.RfcEmisor = vRFCEmisor
-        Request.InfoBasica.RfcReceptor = vRFCReceptor
-        Request.InfoBasica.Serie = vSerie
-        Request.RefID = vRefID
-        Request.Documento = New TimbradoDicom.mx.timbrefiscal.www.DocumentoType
-        Request.Documento.Archivo = MsInput.ToArray()
-
-        ' Without a PFX the request goes out with no client certificate, and the password is used
-        ' only when a PFX is given.
-        If vPFX <> Space(0) Then
-            ' A wrong password or unreadable certificate throws here, outside the Try, so the
-            ' exception reaches the caller instead of setting eError and returning -1.
-            Dim certificado As New System.Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
-            ServicioTimbrado.ClientCertificates.Add(certificado)
-        End If
-        ServicioTimbrado.Url = vURLWebService
+        vError = Space(0)
         Try
+            ' A file that cannot be read, or a wrong password or unreadable certificate, also
+            ' sets eError and returns -1.
+            MsInput = FileToMemory(vXML)
+            Request = New TimbradoDicom.mx.timbrefiscal.www.RequestTimbradoCFDType
+            ErrorCode = 0
+
+            Request.InfoBasica = New TimbradoDicom.mx.timbrefiscal.www.InfoBasicaType
+            Request.InfoBasica.RfcEmisor = vRFCEmisor
+            Request.InfoBasica.RfcReceptor = vRFCReceptor
+            Request.InfoBasica.Serie = vSerie
+            Request.RefID = vRefID
+            Request.Documento = New TimbradoDicom.mx.timbrefiscal.www.DocumentoType
+            Request.Documento.Archivo = MsInput.ToArray()
+
+            ' Without a PFX the request goes out with no client certificate, and the password is used
+            ' only when a PFX is given.
+            If vPFX <> Space(0) Then
+                Dim certificado As New System.Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
+                ServicioTimbrado.ClientCertificates.Add(certificado)
+            End If
+            ServicioTimbrado.Url = vURLWebService
             ' Result fields are overwritten only after a successful call. On failure they keep
-            ' values from any earlier call on this instance, and eError is never cleared on
-            ' success.
+            ' values from any earlier call on this instance; eError is cleared on each call.
             TimbreFiscal = ServicioTimbrado.timbradoCFD(Request)
             vSelloSAT = TimbreFiscal.selloSAT
             vSelloCFD = TimbreFiscal.selloCFD
@@ -150,7 +148,7 @@ Public Class Timbrado
             ErrorCode = -1
             vError = Ex.ToString
         End Try
-        ' 0 on success, -1 when the service call raised any exception; eError then holds the full
+        ' 0 on success, -1 when any step above raised an exception; eError then holds the full
         ' exception text.
         Timbrar = ErrorCode
     End Function

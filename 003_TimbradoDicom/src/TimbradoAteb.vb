@@ -65,7 +65,8 @@ Public Class TimbradoAteb
     End Property
     ReadOnly Property Version() As String
         Get
-            Version = ExtraerDato(vCFDI, "Version")
+            ' Searched after the XML declaration, whose own version would be found first.
+            Version = ExtraerDato(Mid(vCFDI, InStr(vCFDI, "?>") + 1), "Version")
         End Get
     End Property
     ReadOnly Property noCertificadoSAT() As String
@@ -106,6 +107,7 @@ Public Class TimbradoAteb
         Cabecera.Password = vPassword
 
         ServicioTimbrado.AuthenticationHeaderValue = Cabecera
+        vError = Space(0)
         Try
             ' If this throws, vCFDI keeps the previous response, so the result properties still
             ' read the earlier stamp.

@@ -183,8 +183,8 @@ static class Program
         return "<ResponseCancelaCFDi xmlns=\"" + Cancela + "\" canceled=\"true\" fecha=\"" + DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) + "\"/>";
     }
 
-    // Answers as the text that TimbradoAteb reads: the stamped CFDI, or a Codigo of 3xx with
-    // its DescripcionError.
+    // Answers as the text that TimbradoAteb reads: the stamped CFDI after its XML declaration, or
+    // a Codigo of 3xx with its DescripcionError.
     static string GeneraTimbre(XmlElement cabecera, string xmlBytes)
     {
         if (Valor(cabecera, "UserName") != Ajuste("AtebUsuario") || Valor(cabecera, "Password") != Ajuste("AtebPassword"))
@@ -193,7 +193,7 @@ static class Program
         {
             XmlDocument cfdi;
             Timbrar(Encoding.UTF8.GetString(Convert.FromBase64String(xmlBytes)), null, out cfdi);
-            return cfdi.DocumentElement.OuterXml;
+            return "<?xml version=\"1.0\" encoding=\"UTF-8\"?>" + cfdi.DocumentElement.OuterXml;
         }
         catch (Rechazo ex)
         {

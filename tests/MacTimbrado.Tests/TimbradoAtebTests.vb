@@ -18,6 +18,7 @@ Public Class TimbradoAtebTests
 
         Assert.True(timbrado.Timbrar(File.ReadAllText(TimbradoTests.Muestra)))
         Assert.Matches("^[0-9A-F]{8}-([0-9A-F]{4}-){3}[0-9A-F]{12}$", timbrado.UUID)
+        Assert.Equal("3.3", timbrado.Version)
         Assert.Contains("UUID=""" & timbrado.UUID & """", timbrado.CFDI)
         Assert.NotEqual("", timbrado.SelloSAT)
         Assert.True(Date.TryParse(timbrado.FechaTimbrado, New Date))

@@ -61,4 +61,22 @@ Public Class TimbradoTests
         Assert.NotEqual("", cancelado.eError)
     End Sub
 
+    <Fact>
+    Public Sub UnArchivoOUnPFXQueNoSeLeeDevuelveMenosUno()
+        Dim timbrado = NuevoTimbrado("AAA010101AAA")
+        timbrado.XMl = "no-existe.xml"
+        Assert.Equal(-1S, timbrado.Timbrar())
+        Assert.Contains("no-existe.xml", timbrado.eError)
+
+        timbrado.XMl = Muestra
+        timbrado.PFX = "no-existe.pfx"
+        Assert.Equal(-1S, timbrado.Timbrar())
+        Assert.Contains("no-existe.pfx", timbrado.eError)
+
+        Dim cancelado = NuevoCancelado(Servicio, Guid.NewGuid().ToString())
+        cancelado.PFX = "no-existe.pfx"
+        Assert.Equal(-1S, cancelado.Cancelar())
+        Assert.Contains("no-existe.pfx", cancelado.eError)
+    End Sub
+
 End Class
