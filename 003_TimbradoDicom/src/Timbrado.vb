@@ -128,8 +128,8 @@ Public Class Timbrado
             Request.Documento = New TimbradoDicom.mx.timbrefiscal.www.DocumentoType
             Request.Documento.Archivo = MsInput.ToArray()
 
-            ' Without a PFX the request goes out with no client certificate, and the password is used
-            ' only when a PFX is given.
+            ' Without a PFX the request goes out with no client certificate, and the password is
+            ' used only when a PFX is given.
             If vPFX <> Space(0) Then
                 Dim certificado As New System.Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
                 ServicioTimbrado.ClientCertificates.Add(certificado)
