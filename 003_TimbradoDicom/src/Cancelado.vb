@@ -60,9 +60,9 @@
     Public Function Cancelar() As Int16
         Dim oWebService As New mx.timbrefiscal.cancela.BuzonFiscalCorporativoWS
         Dim oRequest As New mx.timbrefiscal.cancela.RequestCancelaCFDiType
-        Dim oResponse As New mx.timbrefiscal.cancela.ResponseCancelaCFDiType()
-        Dim vrError As Int16, vIntError As Integer
-        Dim vLicencia As Security.Cryptography.X509Certificates.X509Certificate2
+        Dim oResponse As mx.timbrefiscal.cancela.ResponseCancelaCFDiType
+        Dim vrError As Int16
+        Dim vCertificado As Security.Cryptography.X509Certificates.X509Certificate2
 
         vrError = 0
         ' Cleared first so a call never reports the date or error of an earlier call.
@@ -77,16 +77,15 @@
         ' attached only when a PFX path was given. A bad path or password returns -1 too.
         Try
             If vPFX <> Space(0) Then
-                vLicencia = New Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
-                oWebService.ClientCertificates.Add(vLicencia)
+                vCertificado = New Security.Cryptography.X509Certificates.X509Certificate2(vPFX, vContraseñaPFX)
+                oWebService.ClientCertificates.Add(vCertificado)
             End If
             oWebService.Url = vURLWebService
             oResponse = oWebService.cancelaCFDi(oRequest)
             If Not oResponse.canceled Then
-                vIntError = oResponse.Result.Message(0).code
                 ' A code outside the Int16 range, such as 40000, makes CShort throw, so the call
                 ' returns -1.
-                vrError = CShort(vIntError.ToString)
+                vrError = CShort(oResponse.Result.Message(0).code)
                 vError = oResponse.Result.Message(0).message
             End If
             vFechaCanc = oResponse.fecha.ToString
