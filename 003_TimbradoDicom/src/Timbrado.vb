@@ -106,7 +106,7 @@ Public Class Timbrado
         End Get
     End Property
     Function Timbrar() As Short
-        Dim TimbreFiscal As New TimbradoDicom.mx.timbrefiscal.www.TimbreFiscalDigital
+        Dim TimbreFiscal As TimbradoDicom.mx.timbrefiscal.www.TimbreFiscalDigital
         Dim Request As New TimbradoDicom.mx.timbrefiscal.www.RequestTimbradoCFDType
         Dim ServicioTimbrado As New TimbradoDicom.mx.timbrefiscal.www.TimbradoCFDI
         Dim MsInput As MemoryStream
@@ -117,7 +117,6 @@ Public Class Timbrado
             ' A file that cannot be read, or a wrong password or unreadable certificate, also
             ' sets eError and returns -1.
             MsInput = FileToMemory(vXML)
-            Request = New TimbradoDicom.mx.timbrefiscal.www.RequestTimbradoCFDType
             ErrorCode = 0
 
             Request.InfoBasica = New TimbradoDicom.mx.timbrefiscal.www.InfoBasicaType
