@@ -97,7 +97,6 @@ Public Class TimbradoAteb
     Function Timbrar(ByVal XML As String) As Boolean
         Dim Cabecera As New AuthenticationHeader
         Dim ServicioTimbrado As New Service1
-        Dim Resultado As String
         Dim ErrorCode As Short
         Dim CarBytes As Byte()
         Dim ErrorFound As Boolean = False
