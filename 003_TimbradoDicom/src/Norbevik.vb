@@ -6,7 +6,7 @@ Imports TimbradoDicom.mx.oknet.ext
 ''' </summary>
 <ComClass()> Public Class Norbevik
     Dim prEntidad, prUsuario As String
-    Dim Univ As New pyxter
+    Dim Servicio As New pyxter
     Dim vrInstancia, vrUsuario, vrContraseña, vrNumero, vrNip, vrBolsa, vrNodo, vrTransaccion, vrDestino, vrMonto As String
     Dim vrOperadora, vrOperacion, vrFolioOperador, vrMotivo, vrIntentos As String
 
@@ -130,23 +130,17 @@ Imports TimbradoDicom.mx.oknet.ext
 
 
     Public Function Saldo() As Single
-        Dim puSaldo As Single
-
         Comun()
         ' CSng parses the reply using the current culture. A non-numeric reply throws to the
         ' caller.
-        puSaldo = CSng(Univ.consultar_saldo(vrInstancia, prEntidad, prUsuario, vrBolsa, vrNodo))
-        Return puSaldo
+        Return CSng(Servicio.consultar_saldo(vrInstancia, prEntidad, prUsuario, vrBolsa, vrNodo))
     End Function
 
     Public Function Venta() As String
-        Dim puRespuesta As String
-
         Comun()
         ' No other line in this class assigns vrFolioOperador or vrMotivo. Whatever they hold
         ' after this call is what FolioOperador and Motivo report.
-        puRespuesta = Univ.ext_venta(vrInstancia, prEntidad, prUsuario, vrNodo, vrDestino, vrMonto, vrOperadora, vrFolioOperador, vrMotivo)
-        Return puRespuesta
+        Return Servicio.ext_venta(vrInstancia, prEntidad, prUsuario, vrNodo, vrDestino, vrMonto, vrOperadora, vrFolioOperador, vrMotivo)
     End Function
 
     Public Function Consultar() As String
@@ -156,12 +150,9 @@ Imports TimbradoDicom.mx.oknet.ext
     End Function
 
     Public Function Traspaso() As String
-        Dim puRespuesta As String
-
         Comun()
         ' Unlike Venta, this call passes Bolsa and Intentos and does not pass Operadora.
-        puRespuesta = Univ.ext_traspaso(vrInstancia, prEntidad, prUsuario, vrNodo, vrDestino, vrMonto, vrBolsa, vrIntentos, vrMotivo)
-        Return puRespuesta
+        Return Servicio.ext_traspaso(vrInstancia, prEntidad, prUsuario, vrNodo, vrDestino, vrMonto, vrBolsa, vrIntentos, vrMotivo)
     End Function
 
 End Class
