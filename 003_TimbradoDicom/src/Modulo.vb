@@ -20,11 +20,11 @@ Module Modulo
     Function FileToMemory(ByVal Filename As String) As MemoryStream
         Dim ms As New MemoryStream()
         Dim fs As New FileStream(Filename, FileMode.Open, FileAccess.Read)
-        Dim img(fs.Length() - 1) As Byte
+        Dim datos(fs.Length() - 1) As Byte
 
-        fs.Read(img, 0, img.Length())
+        fs.Read(datos, 0, datos.Length())
         fs.Close()
-        ms.Write(img, 0, img.Length())
+        ms.Write(datos, 0, datos.Length())
         Return ms
     End Function
 
